@@ -1,6 +1,5 @@
 ' Stand-in for the Outlook interop, Office core and VSTO runtime assemblies, which no registry
 ' serves: only the types and members that src/ uses, doing what Outlook and the runtime do for them.
-Imports System.Collections.ObjectModel
 Imports System.Reflection
 Imports Microsoft.Office.Core
 
@@ -117,10 +116,10 @@ Namespace Microsoft.Office.Tools.Outlook
     End Interface
 
     Public Class FormRegionCollectionBase
-        Inherits ReadOnlyCollection(Of IFormRegion)
+        Protected ReadOnly FormRegions As IList(Of IFormRegion)
 
         Public Sub New(list As IList(Of IFormRegion))
-            MyBase.New(list)
+            FormRegions = list
         End Sub
     End Class
 
