@@ -18,37 +18,28 @@ Namespace My
             End Get
         End Property
 
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("VTODO")> _
-        Public Property TaskQRFormat() As String
+        Public ReadOnly Property TaskQRFormat() As String
             Get
                 Return CType(Me("TaskQRFormat"), String)
             End Get
-            Set(ByVal value As String)
-                Me("TaskQRFormat") = value
-            End Set
         End Property
 
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("MECARD")> _
-        Public Property ContactQRFormat() As String
+        Public ReadOnly Property ContactQRFormat() As String
             Get
                 Return CType(Me("ContactQRFormat"), String)
             End Get
-            Set(ByVal value As String)
-                Me("ContactQRFormat") = value
-            End Set
         End Property
 
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("VEVENT")> _
-        Public Property EventQRFormat() As String
+        Public ReadOnly Property EventQRFormat() As String
             Get
                 Return CType(Me("EventQRFormat"), String)
             End Get
-            Set(ByVal value As String)
-                Me("EventQRFormat") = value
-            End Set
         End Property
     End Class
 

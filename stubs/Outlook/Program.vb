@@ -32,8 +32,10 @@ Module Program
         End If
         Dim addInPath = Path.GetFullPath(args(0))
         ' As the VSTO runtime does, the add-in runs in a domain of its own, configured by its own
-        ' config file.
+        ' config file. Mono's settings provider reads the entry program's config file instead, so
+        ' the add-in's is handed on there too.
         If AppDomain.CurrentDomain.IsDefaultAppDomain() Then
+            File.Copy(addInPath + ".config", Assembly.GetExecutingAssembly().Location + ".config", True)
             Dim setup As New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(addInPath), .ConfigurationFile = addInPath + ".config"}
             Return AppDomain.CreateDomain("AddIn", Nothing, setup).ExecuteAssembly(Assembly.GetExecutingAssembly().Location, args)
         End If
