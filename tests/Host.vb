@@ -37,18 +37,26 @@ Friend Module Host
     End Function
 
     ''' <summary>
-    ''' Runs click and closes each dialog it opens with the result that answer gives for it.
+    ''' Runs click and closes each dialog it opens with the result that answer gives for it. A
+    ''' failure in answer closes the dialog too and is thrown when the click returns.
     ''' </summary>
     Friend Sub WithDialogs(click As Action, answer As Func(Of Form, DialogResult))
+        Dim failure As Exception = Nothing
         Using timer As New Timer With {.Interval = 100}
             AddHandler timer.Tick, Sub()
                                        For Each form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToList()
-                                           form.DialogResult = answer(form)
+                                           Try
+                                               form.DialogResult = answer(form)
+                                           Catch ex As Exception
+                                               failure = If(failure, ex)
+                                               form.DialogResult = DialogResult.Cancel
+                                           End Try
                                        Next
                                    End Sub
             timer.Start()
             click()
         End Using
+        If failure IsNot Nothing Then Throw failure
     End Sub
 
     ' Mono's message box keeps its text in a field of its form.
