@@ -21,7 +21,6 @@ Public Class AddInTests
                 Assert.True(method IsNot Nothing AndAlso method.ReturnType Is callback.Item3, name.Value)
             Next
         Next
-        Ribbon.Ribbon_Load(Nothing)
 
         AddIn.ShutdownAddIn()
         Assert.Equal({"Startup", "Shutdown"}, Events)
