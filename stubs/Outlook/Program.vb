@@ -35,9 +35,10 @@ Module Program
         ' config file. Mono's settings provider reads the entry program's config file instead, so
         ' the add-in's is handed on there too.
         If AppDomain.CurrentDomain.IsDefaultAppDomain() Then
-            File.Copy(addInPath + ".config", Assembly.GetExecutingAssembly().Location + ".config", True)
-            Dim setup As New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(addInPath), .ConfigurationFile = addInPath + ".config"}
-            Return AppDomain.CreateDomain("AddIn", Nothing, setup).ExecuteAssembly(Assembly.GetExecutingAssembly().Location, args)
+            Dim config = addInPath + ".config", outlookPath = Assembly.GetExecutingAssembly().Location
+            File.Copy(config, outlookPath + ".config", True)
+            Dim setup As New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(addInPath), .ConfigurationFile = config}
+            Return AppDomain.CreateDomain("AddIn", Nothing, setup).ExecuteAssembly(outlookPath, args)
         End If
 
         Dim item As Object, ribbonId As String
