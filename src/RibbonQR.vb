@@ -171,31 +171,31 @@ Public Class RibbonQR
 
               'MECARD - Full name and contact name.
 
-              data = data + "N:" + contactItem.FullName + ";"
+              data = data + "N:" + MeCardEscape(contactItem.FullName) + ";"
 
               'MECARD - Organization
 
-              data = data + "ORG:" + contactItem.CompanyName + ";"
+              data = data + "ORG:" + MeCardEscape(contactItem.CompanyName) + ";"
 
               'MECARD - Title
 
-              data = data + "TITLE:" + contactItem.Title + ";"
+              data = data + "TITLE:" + MeCardEscape(contactItem.Title) + ";"
 
               'MECARD - Email address
 
-              data = data + "EMAIL:" + contactItem.Email1Address + ";"
+              data = data + "EMAIL:" + MeCardEscape(contactItem.Email1Address) + ";"
 
               'MECARD - Business telephone number
 
-              data = data + "TEL:" + contactItem.BusinessTelephoneNumber + ";"
+              data = data + "TEL:" + MeCardEscape(contactItem.BusinessTelephoneNumber) + ";"
 
               'MECARD - Business address
 
-              data = data + "ADR:" + contactItem.BusinessAddress + ";"
+              data = data + "ADR:" + MeCardEscape(contactItem.BusinessAddress) + ";"
 
               'MECARD - Business home page
 
-              data = data + "URL:" + contactItem.BusinessHomePage + ";"
+              data = data + "URL:" + MeCardEscape(contactItem.BusinessHomePage) + ";"
 
               ' The extra semicolon ends the record with ";;".
               data = data + ";"
@@ -206,46 +206,46 @@ Public Class RibbonQR
 
               'MECARD - Full name and contact name.
 
-              data = data + "N:" + contactItem.FullName + ";"
+              data = data + "N:" + MeCardEscape(contactItem.FullName) + ";"
 
               'MECARD - Organization
 
-              data = data + "ORG:" + contactItem.CompanyName + ";"
+              data = data + "ORG:" + MeCardEscape(contactItem.CompanyName) + ";"
 
               'MECARD - Title
 
-              data = data + "TITLE:" + contactItem.Title + ";"
+              data = data + "TITLE:" + MeCardEscape(contactItem.Title) + ";"
 
               'MECARD - Email address
 
-              data = data + "EMAIL:" + contactItem.Email1Address + ";"
+              data = data + "EMAIL:" + MeCardEscape(contactItem.Email1Address) + ";"
 
               ' Default TEL
 
               If Not String.IsNullOrEmpty(contactItem.HomeTelephoneNumber) Then
-                data = data + "TEL:" + contactItem.HomeTelephoneNumber + ";"
+                data = data + "TEL:" + MeCardEscape(contactItem.HomeTelephoneNumber) + ";"
               Else
-                data = data + "TEL:" + contactItem.BusinessTelephoneNumber + ";"
+                data = data + "TEL:" + MeCardEscape(contactItem.BusinessTelephoneNumber) + ";"
               End If
 
               ' The mobile number is always added as a second TEL, even when empty, which gives
               ' "TEL:;".
-              data = data + "TEL:" + contactItem.MobileTelephoneNumber + ";"
+              data = data + "TEL:" + MeCardEscape(contactItem.MobileTelephoneNumber) + ";"
 
               'MECARD - Business address
 
               If Not String.IsNullOrEmpty(contactItem.HomeAddress) Then
-                data = data + "ADR:" + contactItem.HomeAddress + ";"
+                data = data + "ADR:" + MeCardEscape(contactItem.HomeAddress) + ";"
               Else
-                data = data + "ADR:" + contactItem.BusinessAddress + ";"
+                data = data + "ADR:" + MeCardEscape(contactItem.BusinessAddress) + ";"
               End If
 
               'MECARD - Business home page
 
               If Not String.IsNullOrEmpty(contactItem.PersonalHomePage) Then
-                data = data + "URL:" + contactItem.PersonalHomePage + ";"
+                data = data + "URL:" + MeCardEscape(contactItem.PersonalHomePage) + ";"
               Else
-                data = data + "URL:" + contactItem.BusinessHomePage + ";"
+                data = data + "URL:" + MeCardEscape(contactItem.BusinessHomePage) + ";"
               End If
 
               data = data + ";"
@@ -435,6 +435,14 @@ Public Class RibbonQR
       End If
     Next
     Return tmp2
+  End Function
+
+  ''' <summary>
+  ''' Puts a backslash before each character that MECARD reserves, so that, for example,
+  ''' "1 Main St; Town" stays one ADR value as "1 Main St\; Town".
+  ''' </summary>
+  Private Function MeCardEscape(ByVal value As String) As String
+    Return Replace(Replace(Replace(Replace(value, "\", "\\"), ";", "\;"), ",", "\,"), ":", "\:")
   End Function
 
   Public Function ToDate69(ByVal d As DateTime) As String

@@ -15,6 +15,7 @@ Imports ZXing
 Public Class QRCodeTests
     Private Shared ReadOnly ChartPort As Integer = ChartServer.Start(0)
     Private Const Sorry As String = "Sorry, there is some problem getting the data from the item."
+    Private Shared shownForm As FormQRCode, shownImage As Bitmap
 
     Public Sub New()
         WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", ChartPort)
@@ -30,7 +31,9 @@ Public Class QRCodeTests
         WithDialogs(Sub() Ribbon.OnBtnQRCoderGenClick(InWindow(item)),
                     Function(form)
                         If TypeOf form Is FormQRCode Then
-                            shown = New BarcodeReader With {.Options = New Common.DecodingOptions With {.PureBarcode = True}}.Decode(CType(CType(form, FormQRCode).PictureBox1.Image, Bitmap)).Text
+                            shownForm = CType(form, FormQRCode)
+                            shownImage = CType(shownForm.PictureBox1.Image, Bitmap)
+                            shown = New BarcodeReader With {.Options = New Common.DecodingOptions With {.PureBarcode = True}}.Decode(shownImage).Text
                         ElseIf MessageOf(form).StartsWith("Do you want") Then
                             Return answer
                         Else
@@ -94,6 +97,11 @@ Public Class QRCodeTests
         ' Business values stand in for empty home ones; the mobile TEL stays, empty.
         contact.HomeTelephoneNumber = "" : contact.MobileTelephoneNumber = Nothing : contact.HomeAddress = Nothing : contact.PersonalHomePage = ""
         Assert.Equal(Head & "TEL:555-0100;TEL:;ADR:1 Office Road;URL:contoso.example;;", Click(contact, DialogResult.No))
+
+        ' Characters that MECARD reserves are escaped, so that each value stays one field.
+        contact.CompanyName = "Contoso, Ltd." : contact.BusinessAddress = "1 Main St; Springfield" : contact.BusinessHomePage = "http://contoso.example"
+        Assert.Equal("MECARD:;N:Ann Lee;ORG:Contoso\, Ltd.;TITLE:Engineer;EMAIL:ann@example.com;TEL:555-0100;ADR:1 Main St\; Springfield;URL:http\://contoso.example;;",
+                     Click(contact))
     End Sub
 
     <Fact>
