@@ -281,12 +281,14 @@ Public Class RibbonQR
       If data = "" Then
         MsgBox("Sorry, there is some problem getting the data from the item.")
       Else
-        Dim form = New FormQRCode
-        ' The whole text is URL-encoded, so line breaks, semicolons and spaces travel encoded,
-        ' with a space sent as "+".
-        form.LoadWebImageToPictureBox(form.PictureBox1, qrcodeAPI + HttpUtility.UrlEncode(data))
-        ' Modal, so this blocks until the dialog is closed.
-        form.ShowDialog()
+        Using form = New FormQRCode
+          ' The whole text is URL-encoded, so line breaks, semicolons and spaces travel encoded,
+          ' with a space sent as "+".
+          form.LoadWebImageToPictureBox(form.PictureBox1, qrcodeAPI + HttpUtility.UrlEncode(data))
+          ' Modal, so this blocks until the dialog is closed; then the form and its image are released.
+          form.ShowDialog()
+          form.PictureBox1.Image.Dispose()
+        End Using
       End If
 
     Catch ex As Exception
@@ -295,8 +297,9 @@ Public Class RibbonQR
   End Sub
 
   Public Sub OnBtnQRCoderInfoClick(control As IRibbonControl)
-    Dim infoForm = New FormInfo
-    infoForm.ShowDialog()
+    Using infoForm = New FormInfo
+      infoForm.ShowDialog()
+    End Using
   End Sub
 
   ''' <summary>

@@ -45,6 +45,7 @@ Public Class AddInTests
                                                                       End Function)
         Assert.IsType(Of FormInfo)(shown)
         Assert.False(shown.Visible)
+        Assert.True(shown.IsDisposed)
     End Sub
 
     <Fact>

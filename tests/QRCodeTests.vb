@@ -62,6 +62,9 @@ Public Class QRCodeTests
                                        .StartDate = #3/1/2012 9:00:00 AM#, .Categories = "Red; Blue Team"}
         Assert.Equal("BEGIN:VTODO" & vbCrLf & "COMPLETED:20120305T140709" & vbCrLf & "DTSTART:20120301T090000" & vbCrLf &
                      "SUMMARY:Buy milk" & vbCrLf & "CATEGORIES:Red,BlueTeam" & vbCrLf & "END:VTODO", Click(task))
+        ' The closed dialog and its image are released.
+        Assert.True(shownForm.IsDisposed)
+        Assert.Throws(Of ArgumentException)(Function() shownImage.Width)
 
         ' COMPLETED only when complete; unset dates and categories are left out; any case of VTODO.
         Dim open As New TaskItem With {.Subject = "Call Bob", .Status = OlTaskStatus.olTaskInProgress, .DateCompleted = #3/5/2012#, .DueDate = #3/9/2012 5:00:00 PM#}
