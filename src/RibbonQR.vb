@@ -448,13 +448,11 @@ Public Class RibbonQR
     Return Replace(Replace(Replace(Replace(value, "\", "\\"), ";", "\;"), ",", "\,"), ":", "\:")
   End Function
 
-  Public Function ToDate69(ByVal d As DateTime) As String
+  Public Function ToDateStamp(ByVal d As DateTime) As String
 
     ' Seconds are always written as 00. For example, 5 March 2012 14:07:45 becomes
     ' "20120305140700Z".
-    Dim tmp As String = CStr(d.Year) + ToDig(d.Month) + ToDig(d.Day) + ToDig(d.Hour) + ToDig(d.Minute) + "00" + "Z"
-
-    Return tmp
+    Return CStr(d.Year) + ToDig(d.Month) + ToDig(d.Day) + ToDig(d.Hour) + ToDig(d.Minute) + "00" + "Z"
 
   End Function
 

@@ -140,6 +140,6 @@ Public Class QRCodeTests
         Assert.Equal({"07", "09", "10", "12"}, {7, 9, 10, 12}.Select(AddressOf Ribbon.ToDig))
         Assert.Equal("ab" & vbTab & "c", Ribbon.NoSpac(" a b" & vbTab & "c "))
         Assert.Throws(Of NullReferenceException)(Function() Ribbon.NoSpac(Nothing))
-        Assert.Equal("20120305140700Z", Ribbon.ToDate69(#3/5/2012 2:07:45 PM#))
+        Assert.Equal("20120305140700Z", Ribbon.ToDateStamp(#3/5/2012 2:07:45 PM#))
     End Sub
 End Class
