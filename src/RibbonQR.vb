@@ -335,58 +335,58 @@ Public Class RibbonQR
     ' Example: d = 10 (2 + 8) gives "MO,WE". A value of 0 gives an empty string, and bits above 64
     ' are ignored.
     Dim sdays As String = ""
-    Dim ya As Boolean = False
-    ' ya records that a day was already written, so a comma goes before each later one.
+    Dim dayWritten As Boolean = False
+    ' Once a day is written, a comma goes before each later one.
     If (d And 1) <> 0 Then
       sdays = sdays & "SU"
-      ya = True
+      dayWritten = True
     End If
 
     If (d And 2) <> 0 Then
-      If (ya = True) Then
+      If (dayWritten = True) Then
         sdays = sdays & ","
       End If
       sdays = sdays & "MO"
-      ya = True
+      dayWritten = True
     End If
 
     If (d And 4) <> 0 Then
-      If (ya = True) Then
+      If (dayWritten = True) Then
         sdays = sdays & ","
       End If
       sdays = sdays & "TU"
-      ya = True
+      dayWritten = True
     End If
 
     If (d And 8) <> 0 Then
-      If (ya = True) Then
+      If (dayWritten = True) Then
         sdays = sdays & ","
       End If
       sdays = sdays & "WE"
-      ya = True
+      dayWritten = True
     End If
 
     If (d And 16) <> 0 Then
-      If (ya = True) Then
+      If (dayWritten = True) Then
         sdays = sdays & ","
       End If
       sdays = sdays & "TH"
-      ya = True
+      dayWritten = True
     End If
 
     If (d And 32) <> 0 Then
-      If (ya = True) Then
+      If (dayWritten = True) Then
         sdays = sdays & ","
       End If
       sdays = sdays & "FR"
-      ya = True
+      dayWritten = True
     End If
 
     If (d And 64) <> 0 Then
-      If (ya = True) Then
+      If (dayWritten = True) Then
         sdays = sdays & ","
       End If
-      ' Saturday is the last day checked, so ya is not updated after it.
+      ' Saturday is the last day checked, so dayWritten is not updated after it.
       sdays = sdays & "SA"
     End If
 
@@ -396,8 +396,8 @@ Public Class RibbonQR
   ''' <summary>
   ''' Maps week-of-month 1 to 5 to the days it covers. Any other value gives "0".
   ''' </summary>
-  Public Function GetMonthDays(ByVal xieme As Integer) As String
-    Select Case xieme
+  Public Function GetMonthDays(ByVal weekOfMonth As Integer) As String
+    Select Case weekOfMonth
       Case 1
         GetMonthDays = "1,2,3,4,5,6,7"
       Case 2
@@ -431,13 +431,13 @@ Public Class RibbonQR
   ''' throws.
   ''' </summary>
   Public Function NoSpac(ByVal value As String) As String
-    Dim tmp2 As String = ""
+    Dim result As String = ""
     For Each tmpchar As Char In value.ToCharArray
       If tmpchar <> " "c Then
-        tmp2 = tmp2 + tmpchar
+        result = result + tmpchar
       End If
     Next
-    Return tmp2
+    Return result
   End Function
 
   ''' <summary>
